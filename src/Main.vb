@@ -50,6 +50,7 @@ Public Class Main
         cboMirror.Text = My.Settings.MirrorType
 
         RenkeiEndFlag = My.Settings.RenkeiEnd
+        cmiRenkeiEnd.Checked = RenkeiEndFlag
 
         ExpandOption()
     End Sub
@@ -241,6 +242,31 @@ Public Class Main
             LastScale = txtScaleZ.Text
             ChangeFlag = False
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Makes the three boxes' numbers the host's active scale. Text that is not a number is not
+    ''' applied; either way the boxes show the active scale again.
+    ''' </summary>
+    Private Sub SetScale()
+        If IsNumeric(txtScaleX.Text) And IsNumeric(txtScaleY.Text) And IsNumeric(txtScaleZ.Text) Then
+            Dim scale As MicroStationDGN.Point3d
+            scale.X = CDbl(txtScaleX.Text)
+            scale.Y = CDbl(txtScaleY.Text)
+            scale.Z = CDbl(txtScaleZ.Text)
+            MSapp.ActiveSettings.Scale = scale
+        End If
+        GetScale()
+    End Sub
+
+    ''' <summary>
+    ''' Puts value into all three boxes, then applies them.
+    ''' </summary>
+    Private Sub SetScale(ByVal value As String)
+        txtScaleX.Text = value
+        txtScaleY.Text = value
+        txtScaleZ.Text = value
+        SetScale()
     End Sub
 
     Private Sub txtScaleX_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtScaleX.KeyDown
