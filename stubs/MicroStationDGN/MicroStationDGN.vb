@@ -15,6 +15,7 @@ Public Class Host
     Friend ReadOnly Settings As New Settings
     Friend ReadOnly Cells As New List(Of CellInformation)
     Friend ReadOnly Applications As New List(Of Application)
+    Friend ReadOnly Model As New ModelReference
     Friend ReadOnly CommandState As New CommandState
 
     ''' <summary>Carries out the session file's lines; without such a file the host is not running.</summary>
@@ -67,6 +68,14 @@ Public Class Host
                     For Each app As Application In Applications.ToArray()
                         app.RaiseUnload(words(1))
                     Next
+                Case "line"
+                    Model.Elements.Add(New Element("line", "", PointAt(words, 1), PointAt(words, 3)))
+                Case "point"
+                    CommandState.DataPoint(PointAt(words, 1), Model)
+                Case "move"
+                    CommandState.Move(PointAt(words, 1))
+                Case "reset"
+                    CommandState.Reset()
                 Case Else
                     Console.Error.WriteLine("unknown line: " & line)
             End Select
@@ -77,6 +86,10 @@ Public Class Host
 
     Private Shared Function Number(ByVal word As String) As Double
         Return Double.Parse(word, CultureInfo.InvariantCulture)
+    End Function
+
+    Private Shared Function PointAt(ByVal words() As String, ByVal index As Integer) As Point3d
+        Return New Point3d With {.X = Number(words(index)), .Y = Number(words(index + 1))}
     End Function
 End Class
 
@@ -116,6 +129,37 @@ Public Class Application
             Return Session.CommandState
         End Get
     End Property
+
+    Public ReadOnly Property ActiveModelReference As ModelReference
+        Get
+            Return Session.Model
+        End Get
+    End Property
+
+    Public Function Matrix3dIdentity() As Matrix3d
+        Matrix3dIdentity.RowX.X = 1
+        Matrix3dIdentity.RowY.Y = 1
+        Matrix3dIdentity.RowZ.Z = 1
+    End Function
+
+    ''' <summary>A cell at Origin: its origin and the ends of its x and y axes, turned by Rotation and scaled.</summary>
+    Public Function CreateCellElement2(ByVal CellName As String, ByVal Origin As Point3d, ByVal Scale As Point3d, ByVal TrueScale As Boolean, ByVal Rotation As Matrix3d) As CellElement
+        Return New CellElement(CellName, CellPoints(Origin, Scale, Rotation))
+    End Function
+
+    Public Function CreateSharedCellElement2(ByVal CellName As String, ByVal Origin As Point3d, ByVal Scale As Point3d, ByVal TrueScale As Boolean, ByVal Rotation As Matrix3d) As SharedCellElement
+        Return New SharedCellElement(CellName, CellPoints(Origin, Scale, Rotation))
+    End Function
+
+    Private Shared Function CellPoints(ByVal Origin As Point3d, ByVal Scale As Point3d, ByVal Rotation As Matrix3d) As Point3d()
+        Dim xEnd As Point3d = Origin
+        Dim yEnd As Point3d = Origin
+        xEnd.X += Rotation.RowX.X * Scale.X
+        xEnd.Y += Rotation.RowY.X * Scale.X
+        yEnd.X += Rotation.RowX.Y * Scale.Y
+        yEnd.Y += Rotation.RowY.Y * Scale.Y
+        Return New Point3d() {Origin, xEnd, yEnd}
+    End Function
 
     Public Sub ShowCommand(ByVal Command As String)
         Console.WriteLine("command: " & Command)
@@ -172,13 +216,47 @@ Public Class CellInformationEnumerator
     End Property
 End Class
 
+''' <summary>The current command and its locate: a pick, then dynamics once Accept starts them.</summary>
 Public Class CommandState
     Friend Command As ILocateCommandEvents
+    Private Dynamic As Boolean
+    Private Located As Element
+    Private ReadOnly View As New View
 
-    ''' <summary>Makes Command the current command and starts it.</summary>
+    ''' <summary>Makes Command the current command and starts it; dynamics end.</summary>
     Public Sub StartLocate(ByVal Command As ILocateCommandEvents)
         Me.Command = Command
+        Dynamic = False
         Command.Start()
+    End Sub
+
+    Public Sub StartDynamics()
+        Dynamic = True
+    End Sub
+
+    ''' <summary>A data point: picks the first element of the model within 0.5, or is accepted while dynamics run.</summary>
+    Friend Sub DataPoint(ByVal point As Point3d, ByVal model As ModelReference)
+        If Command Is Nothing Then Return
+        If Dynamic Then
+            Command.Accept(Located, point, View)
+            Return
+        End If
+        Located = model.Elements.Find(Function(element) element.Near(point))
+        If Located Is Nothing Then
+            Command.LocateFailed()
+            Return
+        End If
+        Dim accepted As Boolean = True
+        Command.LocateFilter(Located, point, accepted)
+        If accepted Then Command.Accept(Located, point, View)
+    End Sub
+
+    Friend Sub Move(ByVal point As Point3d)
+        If Command IsNot Nothing AndAlso Dynamic Then Command.Dynamics(point, View, MsdDrawingMode.msdDrawingModeTemporary)
+    End Sub
+
+    Friend Sub Reset()
+        If Command IsNot Nothing Then Command.LocateReset()
     End Sub
 
     Public Function CreateLocateCriteria(ByVal ReplaceCurrent As Boolean) As LocateCriteria
@@ -195,6 +273,15 @@ End Class
 Public Class LocateCriteria
 End Class
 
+Public Class ModelReference
+    Friend ReadOnly Elements As New List(Of Element)
+
+    Public Sub AddElement(ByVal Element As Element)
+        Elements.Add(Element)
+        Console.WriteLine("added: " & Element.ToString())
+    End Sub
+End Class
+
 Public Class View
 End Class
 
@@ -206,6 +293,12 @@ Public Structure Point3d
     Public X As Double
     Public Y As Double
     Public Z As Double
+End Structure
+
+Public Structure Matrix3d
+    Public RowX As Point3d
+    Public RowY As Point3d
+    Public RowZ As Point3d
 End Structure
 
 ''' <summary>An element of the model: its kind, its name and its points.</summary>
@@ -250,6 +343,19 @@ Public Class Element
         Next
     End Sub
 
+    ''' <summary>True where point lies within 0.5 of a segment between two of the points.</summary>
+    Friend Function Near(ByVal point As Point3d) As Boolean
+        For i As Integer = 1 To Points.Length - 1
+            Dim a As Point3d = Points(i - 1)
+            Dim dx As Double = Points(i).X - a.X
+            Dim dy As Double = Points(i).Y - a.Y
+            Dim along As Double = 0
+            If dx <> 0 Or dy <> 0 Then along = Math.Max(0, Math.Min(1, ((point.X - a.X) * dx + (point.Y - a.Y) * dy) / (dx * dx + dy * dy)))
+            If Math.Sqrt((a.X + along * dx - point.X) ^ 2 + (a.Y + along * dy - point.Y) ^ 2) <= 0.5 Then Return True
+        Next
+        Return False
+    End Function
+
     Public Sub Redraw(ByVal DrawMode As MsdDrawingMode)
         Console.WriteLine("redraw " & DrawMode.ToString() & ": " & ToString())
     End Sub
@@ -286,4 +392,6 @@ Public Interface ILocateCommandEvents
     Sub Dynamics(ByRef Point As Point3d, ByVal View As View, ByVal DrawMode As MsdDrawingMode)
     Sub LocateFailed()
     Sub LocateReset()
+    Sub LocateFilter(ByVal Element As Element, ByRef Point As Point3d, ByRef Accepted As Boolean)
+    Sub Accept(ByVal Element As Element, ByRef Point As Point3d, ByVal View As View)
 End Interface
