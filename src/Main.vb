@@ -149,11 +149,47 @@ Public Class Main
     End Sub
     Public Sub Start() Implements MicroStationDGN.ILocateCommandEvents.Start
         Dim oLocateCriteria As MicroStationDGN.LocateCriteria
+        'どの開始でも次の選択から新しいセルとなる
+        StartElement = Nothing
+        StartSharedElement = Nothing
         oLocateCriteria = MSapp.CommandState.CreateLocateCriteria(False)
         MSapp.CommandState.SetLocateCriteria(oLocateCriteria)
         MSapp.CommandState.EnableAccuSnap()
         MSapp.ShowCommand("Select Element")
         MSapp.ShowPrompt("セル配置の基準となる要素を選択してください")
+    End Sub
+    Public Sub LocateFilter(ByVal Element As MicroStationDGN.Element, ByRef Point As MicroStationDGN.Point3d, ByRef Accepted As Boolean) Implements MicroStationDGN.ILocateCommandEvents.LocateFilter
+    End Sub
+    ''' <summary>
+    ''' The first data point fixes StartPoint and creates the active cell there; the next one adds
+    ''' the turned cell to the model and starts the locate again for the next cell.
+    ''' </summary>
+    Public Sub Accept(ByVal Element As MicroStationDGN.Element, ByRef Point As MicroStationDGN.Point3d, ByVal View As MicroStationDGN.View) Implements MicroStationDGN.ILocateCommandEvents.Accept
+        If StartElement IsNot Nothing Or StartSharedElement IsNot Nothing Then
+            If SharedCellFlag Then
+                MSapp.ActiveModelReference.AddElement(CreateRotatedElement(StartSharedElement, Point))
+            Else
+                MSapp.ActiveModelReference.AddElement(CreateRotatedElement(StartElement, Point))
+            End If
+            MSapp.CommandState.StartLocate(Me)
+            Return
+        End If
+
+        StartPoint = Point
+        '鏡映の軸：水平ならX方向、垂直ならY方向
+        MirrorPoint(0) = StartPoint
+        MirrorPoint(1) = StartPoint
+        If MirrorFlag = MirrorType.Horizontal Then
+            MirrorPoint(1).X += 1
+        ElseIf MirrorFlag = MirrorType.Vertical Then
+            MirrorPoint(1).Y += 1
+        End If
+        If SharedCellFlag Then
+            StartSharedElement = MSapp.CreateSharedCellElement2(txtCellName.Text, StartPoint, MSapp.ActiveSettings.Scale, True, MSapp.Matrix3dIdentity)
+        Else
+            StartElement = MSapp.CreateCellElement2(txtCellName.Text, StartPoint, MSapp.ActiveSettings.Scale, True, MSapp.Matrix3dIdentity)
+        End If
+        MSapp.CommandState.StartDynamics()
     End Sub
 
     Private Sub Main_HelpButtonClicked(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.HelpButtonClicked
