@@ -124,4 +124,46 @@ Public Class MainTests
         Panel.cmiRefresh.PerformClick()
         Assert.True(painted > 0)
     End Sub
+    Private Function Place(ByVal ParamArray lines() As String) As String()
+        Panel.btnExecute.PerformClick()
+        For Each line As String In lines
+            Host.Current.Run(line)
+        Next
+        Return Output.ToString().Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    <Fact>
+    Public Sub PlacesTheSharedActiveCellTurnedAboutThePickThenStartsOver()
+        Open()
+        Dim printed() As String = Place("point 50 0", "move 50 10", "point 50 10")
+        Assert.Contains("redraw msdDrawingModeTemporary: shared cell DOOR (50.000, 0.000) (50.000, -2.000) (52.000, 0.000)", printed)
+        Assert.Equal("added: shared cell DOOR (50.000, 0.000) (50.000, -2.000) (52.000, 0.000)", printed(printed.Length - 3))
+        Assert.StartsWith("prompt: ", printed(printed.Length - 1))
+    End Sub
+
+    <Fact>
+    Public Sub PlacesANormalCellWhenTheLibraryHoldsItSo()
+        Open()
+        Host.Current.Run("activecell WINDOW")
+        Raise(Panel, "OnMouseEnter", EventArgs.Empty)
+        Assert.Contains("added: cell WINDOW (50.000, 0.000) (52.000, 0.000) (50.000, 2.000)", Place("point 50 0", "point 40 0"))
+    End Sub
+
+    <Theory>
+    <InlineData("水平", "added: shared cell DOOR (50.000, 0.000) (50.000, -2.000) (48.000, 0.000)")>
+    <InlineData("垂直", "added: shared cell DOOR (50.000, 0.000) (50.000, 2.000) (52.000, 0.000)")>
+    Public Sub MirrorsAboutTheLineThroughThePickBeforeTurning(ByVal choice As String, ByVal added As String)
+        Open()
+        Panel.cboMirror.Text = choice
+        Assert.Equal(choice, Saved.MirrorType)
+        Assert.Contains(added, Place("point 50 0", "point 50 10"))
+    End Sub
+
+    <Fact>
+    Public Sub AResetOrAPickOnNothingStartsTheLocateAgain()
+        Open()
+        Dim printed() As String = Place("point 50 0", "reset", "point 50 30", "point 20 0", "point 20 10")
+        Assert.Equal(4, Array.FindAll(printed, Function(line) line.StartsWith("prompt: ")).Length)
+        Assert.Contains("added: shared cell DOOR (20.000, 0.000) (20.000, -2.000) (22.000, 0.000)", printed)
+    End Sub
 End Class
