@@ -20,7 +20,7 @@ Public Class MainTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Panel.Dispose()
+        Panel?.Dispose()
         Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
     End Sub
 
@@ -165,5 +165,12 @@ Public Class MainTests
         Dim printed() As String = Place("point 50 0", "reset", "point 50 30", "point 20 0", "point 20 10")
         Assert.Equal(4, Array.FindAll(printed, Function(line) line.StartsWith("prompt: ")).Length)
         Assert.Contains("added: shared cell DOOR (20.000, 0.000) (20.000, -2.000) (22.000, 0.000)", printed)
+    End Sub
+
+    <Fact>
+    Public Sub TheManualLiesBesideTheProgram()
+        ' The help button starts Torisetsu.pdf from the program's folder. Mono's shell start never
+        ' hands a document to the desktop's opener, so the test stops at the file.
+        Assert.True(IO.File.Exists(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Main).Assembly.CodeBase).LocalPath), "Torisetsu.pdf")))
     End Sub
 End Class
