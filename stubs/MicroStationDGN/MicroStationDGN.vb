@@ -19,7 +19,7 @@ Public Class Host
     Friend ReadOnly CommandState As New CommandState
 
     ''' <summary>Carries out the session file's lines; without such a file the host is not running.</summary>
-    Public Sub New(ByVal sessionPath As String)
+    Friend Sub New(ByVal sessionPath As String)
         Running = File.Exists(sessionPath)
         If Running Then
             For Each line As String In File.ReadAllLines(sessionPath)
@@ -218,7 +218,7 @@ End Class
 
 ''' <summary>The current command and its locate: a pick, then dynamics once Accept starts them.</summary>
 Public Class CommandState
-    Friend Command As ILocateCommandEvents
+    Private Command As ILocateCommandEvents
     Private Dynamic As Boolean
     Private Located As Element
     Private ReadOnly View As New View
