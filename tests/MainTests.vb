@@ -1,6 +1,3 @@
-Imports PD_CellRotateTrim
-Imports MicroStationDGN
-
 ''' <summary>
 ''' The panel's jobs, through Main as the program opens it beside the host's stand-in, which
 ''' starts from the sample session (DOOR shared, WINDOW normal, active cell DOOR, scale 2 2 1).
@@ -24,11 +21,10 @@ Public Class MainTests
         Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
     End Sub
 
-    Private Function Open() As Main
+    Private Sub Open()
         Panel = New Main
         Panel.Show()
-        Return Panel
-    End Function
+    End Sub
 
     Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
         GetType(Control).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
@@ -124,6 +120,7 @@ Public Class MainTests
         Panel.cmiRefresh.PerformClick()
         Assert.True(painted > 0)
     End Sub
+
     Private Function Place(ByVal ParamArray lines() As String) As String()
         Panel.btnExecute.PerformClick()
         For Each line As String In lines
