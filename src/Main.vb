@@ -59,7 +59,7 @@ Public Class Main
             'アクティブなセルの名前を取得
             txtCellName.Text = MSapp.ActiveSettings.CellName
             '選択したセルのSharedとNonSharelは後で役立つ
-            SharedCellFlag = GetCellInfomation(txtCellName.Text)
+            SharedCellFlag = IsSharedCell(txtCellName.Text)
         Catch COMex As System.Runtime.InteropServices.COMException
             End
         End Try
@@ -201,14 +201,14 @@ Public Class Main
         End Try
     End Sub
 
-    Private Function GetCellInfomation(ByVal cellName As String) As Boolean
-        Dim inform As MicroStationDGN.CellInformation
-        Dim infoms As MicroStationDGN.CellInformationEnumerator
-        infoms = MSapp.GetCellInformationEnumerator(True, True)
-        While infoms.MoveNext
-            inform = infoms.Current
-            If inform.Name = cellName Then
-                Return inform.IsShared
+    Private Function IsSharedCell(ByVal cellName As String) As Boolean
+        Dim cellInfo As MicroStationDGN.CellInformation
+        Dim cellInfos As MicroStationDGN.CellInformationEnumerator
+        cellInfos = MSapp.GetCellInformationEnumerator(True, True)
+        While cellInfos.MoveNext
+            cellInfo = cellInfos.Current
+            If cellInfo.Name = cellName Then
+                Return cellInfo.IsShared
             End If
         End While
 
