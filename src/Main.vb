@@ -97,7 +97,7 @@ Public Class Main
     Private Function CreateRotatedElement(ByVal oBase As MicroStationDGN.Element, ByVal inputPoint As MicroStationDGN.Point3d) As MicroStationDGN.Element
         Dim DX As Double = 0
         Dim DY As Double = 0
-        Dim Rotate As Double = 0
+        Dim Angle As Double = 0
 
         'ドラッグ中の座標を適時取得
         'DXから＋にならないと倍角が生じる
@@ -106,7 +106,7 @@ Public Class Main
         ' Atan2 gives radians in the range -π to π. Because DX and DY run from the cursor back to
         ' StartPoint, a cursor 10 units to the left of StartPoint gives DX=10, DY=0 and angle 0,
         ' and a cursor 10 units below gives DX=0, DY=10 and angle π/2.
-        Rotate = Math.Atan2(DY, DX)
+        Angle = Math.Atan2(DY, DX)
 
         '任意角度回転
         Dim oElementCopy As MicroStationDGN.Element
@@ -119,7 +119,7 @@ Public Class Main
         End If
         CreateRotatedElement = oElementCopy
         ' Rotation is about StartPoint and only about Z; the X and Y angles are zero.
-        CreateRotatedElement.Rotate(StartPoint, 0, 0, Rotate)
+        CreateRotatedElement.Rotate(StartPoint, 0, 0, Angle)
     End Function
     Public Sub Cleanup() Implements MicroStationDGN.ILocateCommandEvents.Cleanup
     End Sub
