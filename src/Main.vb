@@ -381,7 +381,7 @@ Public Class Main
     ''' <summary>
     ''' One handler serves all three scale boxes.
     ''' </summary>
-    Private Sub txtScaleX_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScaleX.TextChanged, txtScaleY.TextChanged, txtScaleZ.TextChanged
+    Private Sub txtScale_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScaleX.TextChanged, txtScaleY.TextChanged, txtScaleZ.TextChanged
         ChangeFlag = True
     End Sub
 End Class
